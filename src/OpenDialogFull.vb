@@ -771,9 +771,9 @@ Public Class OpenDialogFull
                                                     End If
                                                 Next
                                                 ' Recursion happens only when this xref does not
-                                                ' attach the name directly. Its result replaces any
-                                                ' earlier value, including Nothing.
-                                                If unfoundnested = 0 Then
+                                                ' attach the name directly and no parent has been
+                                                ' found yet, so a later miss keeps a found parent.
+                                                If unfoundnested = 0 AndAlso nestedBlockParent Is Nothing Then
                                                     'Call new check on the reference if a parent file for the nested block was not found
                                                     nestedBlockParent = GetNestedXREFParentFile(xrefdb, nestedBlockName)
                                                 End If
