@@ -23,6 +23,7 @@ Public Module Host
             Dim typed As String = Console.ReadLine()
             If typed Is Nothing OrElse typed.Trim().Equals("QUIT", StringComparison.OrdinalIgnoreCase) Then Exit Do
             Execute(plugin, typed)
+            System.Windows.Forms.Application.DoEvents()
         Loop
     End Sub
 
