@@ -678,13 +678,13 @@ Public Class OpenDialogFull
                         'Check block path for nested direcories
                         Dim blocknamePath As String = Nothing
                         Dim blockNameFilePath As String = btr.PathName
-                        ' Same resolution rules as ConvertPaths: a ".\" path keeps only the file
-                        ' name in the host folder, a bare name goes to the host folder, and any
-                        ' other path is used as is.
+                        ' Same resolution rules as ConvertPaths: a relative (".\" or "..\") path
+                        ' and a bare name go under the host folder, and any other path is used
+                        ' as is.
                         If blockNameFilePath.Contains("\") Then
                             If blockNameFilePath.Contains(".\") Then
                                 Dim pathRoot As String = System.IO.Path.GetDirectoryName(hostPath) + "\"
-                                blocknamePath = pathRoot + System.IO.Path.GetFileName(blockNameFilePath)
+                                blocknamePath = pathRoot + blockNameFilePath
                             Else
                                 blocknamePath = blockNameFilePath
                             End If
@@ -741,9 +741,9 @@ Public Class OpenDialogFull
                                 If btr.IsFromExternalReference Then
                                     If (btr.Name = blockname) Then
 
-                                        ' The path is always resolved against hostPath, even at
-                                        ' deeper recursion levels.
-                                        Dim blocknamePath As String = ConvertPaths(hostPath, btr.PathName)
+                                        ' The path is resolved against the drawing searched,
+                                        ' at every recursion level.
+                                        Dim blocknamePath As String = ConvertPaths(initialDb.Filename, btr.PathName)
 
                                         If File.Exists(blocknamePath) Then
                                             Dim xrefdb As New Database(False, False)
@@ -810,7 +810,7 @@ Public Class OpenDialogFull
                     ' The graph's own host node has no such record in its own drawing, which stops
                     ' the recursion there.
                     If btr.IsFromExternalReference AndAlso btr.Name = node.Name Then
-                        Dim path As String = ConvertPaths(hostPath, btr.PathName)
+                        Dim path As String = ConvertPaths(db.Filename, btr.PathName)
                         If File.Exists(path) Then
                             'Process the nested files within the XREF
                             Dim myAddlXREFdb As New Database(False, False)
@@ -826,7 +826,7 @@ Public Class OpenDialogFull
                                     Dim raster As RasterImageDef = CType(xrefTx.GetObject(entry.Value, OpenMode.ForRead), RasterImageDef)
                                     Dim lastslash As Integer = raster.SourceFileName.LastIndexOf("\")
                                     Dim rastername As String = raster.SourceFileName.Remove(0, lastslash + 1)
-                                    Dim imagePath As String = ConvertPaths(hostPath, raster.SourceFileName)
+                                    Dim imagePath As String = ConvertPaths(path, raster.SourceFileName)
 
                                     If File.Exists(imagePath) Then
                                         If (chbxTrack.Checked = False) Then
@@ -862,7 +862,7 @@ Public Class OpenDialogFull
                                     Dim DWFDef As DwfDefinition = CType(xrefTx.GetObject(entry.Value, OpenMode.ForRead), DwfDefinition)
                                     Dim DWFLastSlash As Integer = DWFDef.SourceFileName.LastIndexOf("\")
                                     Dim DWFBlockName As String = DWFDef.SourceFileName.Remove(0, DWFLastSlash + 1)
-                                    Dim DWFPath As String = ConvertPaths(hostPath, DWFDef.SourceFileName)
+                                    Dim DWFPath As String = ConvertPaths(path, DWFDef.SourceFileName)
 
                                     If File.Exists(DWFPath) Then
                                         If (chbxTrack.Checked = False) Then
@@ -897,7 +897,7 @@ Public Class OpenDialogFull
                                     Dim PDFDef As PdfDefinition = CType(xrefTx.GetObject(entry.Value, OpenMode.ForRead), PdfDefinition)
                                     Dim PDFLastSlash As Integer = PDFDef.SourceFileName.LastIndexOf("\")
                                     Dim PDFBlockName As String = PDFDef.SourceFileName.Remove(0, PDFLastSlash + 1)
-                                    Dim PDFPath As String = ConvertPaths(hostPath, PDFDef.SourceFileName)
+                                    Dim PDFPath As String = ConvertPaths(path, PDFDef.SourceFileName)
 
                                     If File.Exists(PDFPath) Then
                                         If (chbxTrack.Checked = False) Then
@@ -931,7 +931,7 @@ Public Class OpenDialogFull
                                     Dim DGNDef As DgnDefinition = CType(xrefTx.GetObject(entry.Value, OpenMode.ForRead), DgnDefinition)
                                     Dim DGNLastSlash As Integer = DGNDef.SourceFileName.LastIndexOf("\")
                                     Dim DGNBlockName As String = DGNDef.SourceFileName.Remove(0, DGNLastSlash + 1)
-                                    Dim DGNPath As String = ConvertPaths(hostPath, DGNDef.SourceFileName)
+                                    Dim DGNPath As String = ConvertPaths(path, DGNDef.SourceFileName)
 
                                     If File.Exists(DGNPath) Then
                                         If (chbxTrack.Checked = False) Then
@@ -985,9 +985,8 @@ Public Class OpenDialogFull
 
         If objectpath.Contains("\") Then
             If objectpath.Contains(".\") Then
-                Dim mydocname As String = System.IO.Path.GetFileName(objectpath)
                 paththeronamespace = System.IO.Path.GetDirectoryName(mainpath) + "\"
-                newPath = paththeronamespace + mydocname
+                newPath = paththeronamespace + objectpath
             Else
                 newPath = objectpath
             End If

@@ -256,7 +256,8 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
             {"IMAGE", "ACAD_IMAGE_DICT"}, {"DWF", "ACAD_DWFDEFINITIONS"},
             {"PDF", "ACAD_PDFDEFINITIONS"}, {"DGN", "ACAD_DGNDEFINITIONS"}}
 
-        Private fileName As String
+        ''' <summary>The file the drawing was read from; ReadDwgFile sets its field _Filename.</summary>
+        Public ReadOnly Property Filename As String
         Private ReadOnly blockTable As New BlockTable
         Private ReadOnly namedObjects As New DBDictionary
 
@@ -288,7 +289,7 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
             If lines.Count = 0 OrElse lines(0) <> Header Then
                 Throw New Runtime.Exception("eBadDwgHeader: " & path & " is not a drawing")
             End If
-            fileName = path.Replace("\"c, IO.Path.DirectorySeparatorChar)
+            _Filename = path.Replace("\"c, IO.Path.DirectorySeparatorChar)
             For Each line As String In lines.Skip(1)
                 Dim field As String() = line.Split("|"c)
                 Dim loaded As Boolean = field(field.Length - 1) = "Loaded"
@@ -323,7 +324,7 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
         ''' </summary>
         Public Function GetHostDwgXrefGraph(includeGhosts As Boolean) As XrefGraph
             Dim graph As New XrefGraph
-            graph.Nodes.Add(New XrefGraphNode(IO.Path.GetFileName(fileName), False, XrefStatus.Resolved))
+            graph.Nodes.Add(New XrefGraphNode(IO.Path.GetFileName(Filename), False, XrefStatus.Resolved))
             AddXrefNodes(graph, False)
             Return graph
         End Function
@@ -351,7 +352,7 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
 
         ''' <summary>A stored path against this drawing's folder, with backslashes read as separators.</summary>
         Private Function Resolve(storedPath As String) As String
-            Return IO.Path.Combine(IO.Path.GetDirectoryName(fileName), storedPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
+            Return IO.Path.Combine(IO.Path.GetDirectoryName(Filename), storedPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
         End Function
 
         Public Sub ReloadXrefs(xrefIds As ObjectIdCollection)

@@ -112,11 +112,12 @@ Friend Module Gui
         Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Name
     End Function
 
-    ''' <summary>A new folder holding stand-in drawings (name, then its lines) and plain files.</summary>
+    ''' <summary>A new folder holding stand-in drawings (name, then its lines, in a subfolder as "sub/B.dwg") and plain files.</summary>
     Public Function Folder(drawings As Dictionary(Of String, String()), ParamArray files As String()) As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "obnorex-" & Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         For Each entry In drawings
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(dir, entry.Key)))
             File.WriteAllLines(Path.Combine(dir, entry.Key), {"STAND-IN DRAWING"}.Concat(entry.Value))
         Next
         For Each name As String In files

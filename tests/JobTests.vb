@@ -27,6 +27,16 @@ Public Class JobTests
                                                               Click(form, "btn_Cancel")
                                                           End Sub)
         Assert.Empty(Messages)
+        ' Relative and bare paths resolve against the folder of the drawing that holds them.
+        Dim dir As String = Folder(New Dictionary(Of String, String()) From {
+            {"Host.dwg", {"XREF|B|.\sub\B.dwg|Loaded"}},
+            {"sub/B.dwg", {"XREF|C|C.dwg|Loaded", "IMAGE|.\inner.png|Loaded"}},
+            {"sub/C.dwg", {"XREF|N|N.dwg|Loaded", "IMAGE|..\top.png|Loaded"}}}, "sub/inner.png", "top.png")
+        Gui.Type("MELMEVEX_XREFLoadStatus", Choose(Path.Combine(dir, "Host.dwg")), Sub(form)
+                                                                                       Assert.Equal({"B"}, Items(form, "XrefListLoaded"))
+                                                                                       Assert.Equal({"inner.png (Nested Reference)", "top.png (Nested Reference)", "C (Nested Reference)", "N (Nested Reference)"}, Items(form, "ErrorList"))
+                                                                                       Click(form, "btn_Cancel")
+                                                                                   End Sub)
     End Sub
 
     <Fact>
@@ -46,6 +56,16 @@ Public Class JobTests
                      Click(form, "btn_Cancel")
                  End Sub)
         Assert.Equal({"Reselect Drawing File to Run Track Changes... "}, Messages)
+        ' N's parent C is found from the subfolder of B, the drawing that holds C.
+        dir = Folder(New Dictionary(Of String, String()) From {
+            {"Host.dwg", {"XREF|B|.\sub\B.dwg|Loaded"}}, {"sub/B.dwg", {"XREF|C|C.dwg|Loaded"}}, {"sub/C.dwg", {"XREF|N|N.dwg|Loaded"}}})
+        Gui.Type("MELMEVEX_XREFLoadStatus",
+                 Sub(form) CType(Part(form, "chbxTrack"), CheckBox).Checked = True,
+                 Choose(Path.Combine(dir, "Host.dwg")),
+                 Sub(form)
+                     Assert.Equal({"C (Nested Reference) - [Parent File: B ]", "N (Nested Reference) - [Parent File: C ]"}, Items(form, "ErrorList"))
+                     Click(form, "btn_Cancel")
+                 End Sub)
     End Sub
 
     <Fact>
