@@ -271,10 +271,10 @@ Public Class OpenDialogFull
                             ' missing or nested is not reported as having none.
                             XREFCount = XrefListLoaded.Items.Count + XrefListUnloaded.Items.Count + ErrorList.Items.Count
 
-                            xrefDb.Dispose()
-
                             xrefTx.Commit()
                         End Using
+
+                        xrefDb.Dispose()
                     End If
                 Catch Ex As Autodesk.AutoCAD.Runtime.Exception
                     MessageBox.Show("Cannot read file from disk: " + Ex.Message + vbNewLine + Ex.StackTrace.ToString())
@@ -301,11 +301,12 @@ Public Class OpenDialogFull
     Private Sub btn_SaveOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_SaveOpen.Click
         ' Needs at least one checked item in either list; otherwise nothing is read or saved.
         If (XrefListUnloaded.CheckedItems.Count > 0 Or XrefListLoaded.CheckedItems.Count > 0) Then
-            Dim xrefDb As Database = New Database(False, False)
-            ' ReadWrite sharing is used because the same path is overwritten by SaveAs inside
-            ' LoadUnloadXREFs.
-            xrefDb.ReadDwgFile(hostPath, FileShare.ReadWrite, False, "")
-            LoadUnloadXREFs(xrefDb, True)
+            Using xrefDb As Database = New Database(False, False)
+                ' ReadWrite sharing is used because the same path is overwritten by SaveAs inside
+                ' LoadUnloadXREFs.
+                xrefDb.ReadDwgFile(hostPath, FileShare.ReadWrite, False, "")
+                LoadUnloadXREFs(xrefDb, True)
+            End Using
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             ' SendStringToExecute only queues the command, so it runs after this handler returns
             ' and the dialog closes. The trailing space submits it like Enter. The command reads
@@ -319,9 +320,10 @@ Public Class OpenDialogFull
     'Save button click
     Private Sub btn_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         If (XrefListUnloaded.CheckedItems.Count > 0 Or XrefListLoaded.CheckedItems.Count > 0) Then
-            Dim xrefDb As Database = New Database(False, False)
-            xrefDb.ReadDwgFile(hostPath, FileShare.ReadWrite, False, "")
-            LoadUnloadXREFs(xrefDb, True)
+            Using xrefDb As Database = New Database(False, False)
+                xrefDb.ReadDwgFile(hostPath, FileShare.ReadWrite, False, "")
+                LoadUnloadXREFs(xrefDb, True)
+            End Using
             ' hostPath keeps its value and ErrorList is not cleared, so Open can still reopen the
             ' last saved drawing.
             Me.lblDrawing.Text = "Current Selected Drawing: NONE"
@@ -613,6 +615,8 @@ Public Class OpenDialogFull
                 Next
             End If
 
+            xrefTx.Commit()
+
             If save Then
                 ' CloseInput(True) reads all remaining data into memory and releases the source
                 ' file, so SaveAs can overwrite the same path it was read from.
@@ -621,8 +625,6 @@ Public Class OpenDialogFull
                 ' Always written in the AC1027 format, whatever format the file was read in.
                 xrefDb.SaveAs(hostPath, DwgVersion.AC1027)
             End If
-
-            xrefTx.Commit()
         End Using
 
         'Report the number of references loaded and unloaded
