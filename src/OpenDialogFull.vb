@@ -42,21 +42,21 @@ Public Class OpenDialogFull
         Dim RootDirectory As String = CurrentDrawingName.Remove(dwgPath, dwgLength)
 
         Dim inStream As Stream = Nothing
-        Dim saveFileDialog1 As New OpenFileDialog()
+        Dim dwgFileDialog As New OpenFileDialog()
 
         'Sets up New Dialogue
-        saveFileDialog1.InitialDirectory = RootDirectory
-        saveFileDialog1.Filter = "dwg files (*.dwg)|*.dwg"
-        saveFileDialog1.FilterIndex = 2
-        saveFileDialog1.RestoreDirectory = True
+        dwgFileDialog.InitialDirectory = RootDirectory
+        dwgFileDialog.Filter = "dwg files (*.dwg)|*.dwg"
+        dwgFileDialog.FilterIndex = 2
+        dwgFileDialog.RestoreDirectory = True
 
         'Process actual loading of drawing file and access of references loaded and unloaded in the drawing
-        If saveFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            hostPath = saveFileDialog1.FileName
+        If dwgFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            hostPath = dwgFileDialog.FileName
             docname = System.IO.Path.GetFileName(hostPath)
 
             ' SafeFileName is the name without its folder, used only for the label.
-            Dim thisFileName As String = saveFileDialog1.SafeFileName
+            Dim thisFileName As String = dwgFileDialog.SafeFileName
             lblDrawing.Text = "Current Selected Drawing: " & thisFileName
 
             'Check if the selected drawing file is open and cannot be edited
@@ -69,7 +69,7 @@ Public Class OpenDialogFull
                 Try
                     ' The stream is only tested for Nothing and then closed in Finally. The
                     ' drawing itself is read by path below.
-                    inStream = saveFileDialog1.OpenFile()
+                    inStream = dwgFileDialog.OpenFile()
                     If Not (inStream Is Nothing) Then
                         ' An empty side database with no default objects; ReadDwgFile fills it.
                         Dim xrefDb As Database = New Database(False, False)
@@ -754,7 +754,7 @@ Public Class OpenDialogFull
                                             xrg2.InitializeLifetimeService()
                                             'Look in XREF modules for nested reference
                                             If xrg2.NumNodes > 0 Then
-                                                Dim unfoundnested As Integer = 0
+                                                Dim foundnested As Integer = 0
                                                 Dim r As Integer = 0
                                                 For r = 0 To xrg2.NumNodes - 1
                                                     Dim xrgNode2 As XrefGraphNode = xrg2.GetXrefNode(r)
@@ -767,7 +767,7 @@ Public Class OpenDialogFull
                                                         If (Not xrgNode2.IsNested) Then
                                                             If (blockname2 = nestedBlockName) Then
                                                                 nestedBlockParent = xrgNode.Name
-                                                                unfoundnested += 1
+                                                                foundnested += 1
                                                             End If
                                                         End If
                                                     End If
@@ -775,7 +775,7 @@ Public Class OpenDialogFull
                                                 ' Recursion happens only when this xref does not
                                                 ' attach the name directly and no parent has been
                                                 ' found yet, so a later miss keeps a found parent.
-                                                If unfoundnested = 0 AndAlso nestedBlockParent Is Nothing Then
+                                                If foundnested = 0 AndAlso nestedBlockParent Is Nothing Then
                                                     'Call new check on the reference if a parent file for the nested block was not found
                                                     nestedBlockParent = GetNestedXREFParentFile(xrefdb, nestedBlockName)
                                                 End If
@@ -983,18 +983,18 @@ Public Class OpenDialogFull
     'Function to convert paths between two files
     Private Function ConvertPaths(ByVal mainpath As String, ByVal objectpath As String) As String
         Dim newPath As String = Nothing
-        Dim paththeronamespace As String = Nothing
+        Dim pathRoot As String = Nothing
 
         If objectpath.Contains("\") Then
             If objectpath.Contains(".\") Then
-                paththeronamespace = System.IO.Path.GetDirectoryName(mainpath) + "\"
-                newPath = paththeronamespace + objectpath
+                pathRoot = System.IO.Path.GetDirectoryName(mainpath) + "\"
+                newPath = pathRoot + objectpath
             Else
                 newPath = objectpath
             End If
         Else
-            paththeronamespace = System.IO.Path.GetDirectoryName(mainpath) + "\"
-            newPath = paththeronamespace + objectpath
+            pathRoot = System.IO.Path.GetDirectoryName(mainpath) + "\"
+            newPath = pathRoot + objectpath
         End If
 
         Return newPath
