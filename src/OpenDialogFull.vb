@@ -526,7 +526,6 @@ Public Class OpenDialogFull
                     Dim DWFDef As DwfDefinition = CType(xrefTx.GetObject(entry.Value, OpenMode.ForWrite), DwfDefinition)
                     Dim lastslash As Integer = DWFDef.ActiveFileName.LastIndexOf("\")
                     Dim DWFBlockName As String = DWFDef.ActiveFileName.Remove(0, lastslash + 1)
-                    Dim DWFBlockTestName As String = DWFBlockName.Replace(".dwf", "")
 
                     If (XrefListLoaded.CheckedItems.Count > 0) Then
                         For Each itm As String In XrefListLoaded.CheckedItems
@@ -537,7 +536,7 @@ Public Class OpenDialogFull
                                 ' marked graphics-modified so they redraw without the underlay.
                                 ' Each is opened for read and upgraded only when it is of the
                                 ' matching reference type.
-                                Dim reactors As ObjectIdCollection = DirectCast(DWFDef, DBObject).GetPersistentReactorIds()
+                                Dim reactors As ObjectIdCollection = DWFDef.GetPersistentReactorIds()
 
                                 For Each id As ObjectId In reactors
                                     Dim ent As DBObject
@@ -568,7 +567,7 @@ Public Class OpenDialogFull
                         For Each itm As String In XrefListLoaded.CheckedItems
                             If itm = PDFBlockName Then
                                 PDFDef.Unload()
-                                Dim reactors As ObjectIdCollection = DirectCast(PDFDef, DBObject).GetPersistentReactorIds()
+                                Dim reactors As ObjectIdCollection = PDFDef.GetPersistentReactorIds()
 
                                 For Each id As ObjectId In reactors
                                     Dim ent As DBObject
@@ -598,7 +597,7 @@ Public Class OpenDialogFull
                         For Each itm As String In XrefListLoaded.CheckedItems
                             If itm = DGNBlockName Then
                                 DGNDef.Unload()
-                                Dim reactors As ObjectIdCollection = DirectCast(DGNDef, DBObject).GetPersistentReactorIds()
+                                Dim reactors As ObjectIdCollection = DGNDef.GetPersistentReactorIds()
 
                                 For Each id As ObjectId In reactors
                                     Dim ent As DBObject
